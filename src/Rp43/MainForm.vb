@@ -4,6 +4,10 @@ Partial Class MainForm
     Private generator As PersonaGenerator
 
     Public Sub New()
+        InitializeComponent()
+        InitializeControls()
+        generator = New PersonaGenerator()
+        AddHandler generator.PersonaGenerated, AddressOf Generator_PersonaGenerated
     End Sub
 
     Private Sub InitializeControls()

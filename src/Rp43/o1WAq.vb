@@ -3,7 +3,7 @@ Imports System.Text
 
 Namespace Rp43
 Public Class o1WAq
-    Private scooterData As List(Of Et59H)
+    Private scooterData As List(Of ScooterTrip)
     Private routes As Dictionary(Of String, Integer)
     Private peakHours As Dictionary(Of Integer, Integer)
     Private activeZones As Dictionary(Of String, Integer)
@@ -18,12 +18,12 @@ Public Class o1WAq
     Private Sub LoadSampleData()
         ' Times are relative to the moment of construction, so results that depend on the hour
         ' shift with the clock.
-        scooterData = New List(Of Et59H) From {
-            New Et59H With {.ScooterID = "SC1001", .StartTime = Now.AddMinutes(-90), .EndTime = Now.AddMinutes(-75), .StartLocation = "ZoneA", .EndLocation = "ZoneB", .DistanceKM = 2.3},
-            New Et59H With {.ScooterID = "SC1002", .StartTime = Now.AddMinutes(-85), .EndTime = Now.AddMinutes(-60), .StartLocation = "ZoneC", .EndLocation = "ZoneD", .DistanceKM = 1.8},
-            New Et59H With {.ScooterID = "SC1003", .StartTime = Now.AddMinutes(-80), .EndTime = Now.AddMinutes(-65), .StartLocation = "ZoneB", .EndLocation = "ZoneE", .DistanceKM = 3.1},
-            New Et59H With {.ScooterID = "SC1004", .StartTime = Now.AddMinutes(-70), .EndTime = Now.AddMinutes(-50), .StartLocation = "ZoneD", .EndLocation = "ZoneA", .DistanceKM = 2.5},
-            New Et59H With {.ScooterID = "SC1005", .StartTime = Now.AddMinutes(-65), .EndTime = Now.AddMinutes(-45), .StartLocation = "ZoneE", .EndLocation = "ZoneC", .DistanceKM = 2.9}
+        scooterData = New List(Of ScooterTrip) From {
+            New ScooterTrip With {.ScooterID = "SC1001", .StartTime = Now.AddMinutes(-90), .EndTime = Now.AddMinutes(-75), .StartLocation = "ZoneA", .EndLocation = "ZoneB", .DistanceKM = 2.3},
+            New ScooterTrip With {.ScooterID = "SC1002", .StartTime = Now.AddMinutes(-85), .EndTime = Now.AddMinutes(-60), .StartLocation = "ZoneC", .EndLocation = "ZoneD", .DistanceKM = 1.8},
+            New ScooterTrip With {.ScooterID = "SC1003", .StartTime = Now.AddMinutes(-80), .EndTime = Now.AddMinutes(-65), .StartLocation = "ZoneB", .EndLocation = "ZoneE", .DistanceKM = 3.1},
+            New ScooterTrip With {.ScooterID = "SC1004", .StartTime = Now.AddMinutes(-70), .EndTime = Now.AddMinutes(-50), .StartLocation = "ZoneD", .EndLocation = "ZoneA", .DistanceKM = 2.5},
+            New ScooterTrip With {.ScooterID = "SC1005", .StartTime = Now.AddMinutes(-65), .EndTime = Now.AddMinutes(-45), .StartLocation = "ZoneE", .EndLocation = "ZoneC", .DistanceKM = 2.9}
         }
 
         routes = New Dictionary(Of String, Integer)
@@ -113,7 +113,7 @@ Public Class o1WAq
         ToDictionary(Function(g) g.Key, Function(g) g.Count())
 
         ' Every hour from 0 to 23 gets a row, including hours with zero rides.
-        For hour = 0 To 23
+        For hour As Integer = 0 To 23
             Dim usageCount = If(hourlyUsage.ContainsKey(hour), hourlyUsage(hour), 0)
             Dim avgDistance = GetAverageDistance(hour)
             chartData.Rows.Add(hour, usageCount, avgDistance)
@@ -130,7 +130,7 @@ Public Class o1WAq
 
     Public Function r1RXp(
     startZone As String,
-    Optional endZone As String = Nothing) As List(Of Et59H)
+    Optional endZone As String = Nothing) As List(Of ScooterTrip)
 
         Dim results = scooterData.Where(
         Function(r) r.StartLocation.Equals(startZone, StringComparison.OrdinalIgnoreCase)).ToList()
@@ -144,7 +144,7 @@ Public Class o1WAq
         Return results
     End Function
     Public Function j6N4F(fromTime As DateTime,
-    toTime As DateTime) As List(Of Et59H)
+    toTime As DateTime) As List(Of ScooterTrip)
 
         ' A ride must lie entirely within the window, bounds included. Rides crossing either bound
         ' are left out.
@@ -166,7 +166,7 @@ Public Class o1WAq
             writer.WriteLine(vbCrLf & "Most Popular Route: " & Ln70W())
             writer.WriteLine(vbCrLf & "Top 3 Peak Hours:")
 
-            For Each hour In Ld08K()
+            For Each hour As Integer In Ld08K()
                 writer.WriteLine(String.Format(" - {0}:00", hour))
             Next
 
@@ -177,9 +177,9 @@ Public Class o1WAq
         End Using
     End Sub
     Public Sub m9J5B()
-        Dim refreshed As New List(Of Et59H) From {
-        New Et59H With {.ScooterID = "SC1006", .StartTime = Now.AddMinutes(-20), .EndTime = Now.AddMinutes(-10), .StartLocation = "ZoneB", .EndLocation = "ZoneC", .DistanceKM = 1.5},
-        New Et59H With {.ScooterID = "SC1007", .StartTime = Now.AddMinutes(-15), .EndTime = Now.AddMinutes(-5), .StartLocation = "ZoneD", .EndLocation = "ZoneB", .DistanceKM = 2.2}
+        Dim refreshed As New List(Of ScooterTrip) From {
+        New ScooterTrip With {.ScooterID = "SC1006", .StartTime = Now.AddMinutes(-20), .EndTime = Now.AddMinutes(-10), .StartLocation = "ZoneB", .EndLocation = "ZoneC", .DistanceKM = 1.5},
+        New ScooterTrip With {.ScooterID = "SC1007", .StartTime = Now.AddMinutes(-15), .EndTime = Now.AddMinutes(-5), .StartLocation = "ZoneD", .EndLocation = "ZoneB", .DistanceKM = 2.2}
     }
 
         ' Each call appends the same two rides again, so calling twice adds SC1006 and SC1007
@@ -241,16 +241,16 @@ Public Class o1WAq
         ' Debug.WriteLine only emits output when DEBUG is defined.
         Debug.WriteLine(message)
     End Sub
-    Public Function Bq9o5(scooterId As String) As List(Of Et59H)
+    Public Function Bq9o5(scooterId As String) As List(Of ScooterTrip)
         Return scooterData.Where(Function(r) r.ScooterID.Equals(scooterId, StringComparison.OrdinalIgnoreCase)).ToList()
     End Function
 
-    Public Function y2ZCq() As Et59H
+    Public Function y2ZCq() As ScooterTrip
         If scooterData.Count = 0 Then Return Nothing
         Return scooterData.OrderByDescending(Function(r) r.DistanceKM).First()
     End Function
 
-    Public Function z5X3W() As Et59H
+    Public Function z5X3W() As ScooterTrip
         If scooterData.Count = 0 Then Return Nothing
         Return scooterData.OrderBy(Function(r) r.DistanceKM).First()
     End Function
@@ -267,7 +267,7 @@ Public Class o1WAq
 
         ' Start is 2 to 10 minutes ago and distance is in [0, 5) km. Start and end zones may be
         ' the same.
-        Dim generatedRide As New Et59H With {
+        Dim generatedRide As New ScooterTrip With {
         .ScooterID = $"SC{rnd.Next(1000, 9999)}",
         .StartTime = DateTime.Now.AddMinutes(rnd.Next(-10, -1)),
         .EndTime = DateTime.Now,
@@ -416,11 +416,11 @@ Public Class o1WAq
     End Function
     Public Function Yz9k4(
     propertyName As String,
-    propertyValue As Object) As List(Of Et59H)
+    propertyValue As Object) As List(Of ScooterTrip)
 
-        Dim param = Expression.Parameter(GetType(Et59H), "r")
+        Dim param = Expression.Parameter(GetType(ScooterTrip), "r")
         Dim property_ = Expression.Property(param, propertyName)
-        ' propertyName must name a public property of Et59H, or Expression.Property throws.
+        ' propertyName must name a public property of ScooterTrip, or Expression.Property throws.
         ' ChangeType turns the value into that property's type using the current culture, for
         ' example the string "2.3" into Double.
         Dim value = Convert.ChangeType(propertyValue, property_.Type)
@@ -429,7 +429,7 @@ Public Class o1WAq
         ' For strings, Expression.Equal compares with =, which is case-sensitive here, unlike the
         ' OrdinalIgnoreCase filters elsewhere.
         Dim comparison = Expression.Equal(property_, constant)
-        Dim lambda = Expression.Lambda(Of Func(Of Et59H, Boolean))(comparison, param).Compile()
+        Dim lambda = Expression.Lambda(Of Func(Of ScooterTrip, Boolean))(comparison, param).Compile()
 
         Return scooterData.Where(lambda).ToList()
     End Function
@@ -577,7 +577,7 @@ Public Class o1WAq
         Return $"User likely belongs to Cluster {hash}"
     End Function
 
-    Public Function Wb51A(percentile As Double) As List(Of Et59H)
+    Public Function Wb51A(percentile As Double) As List(Of ScooterTrip)
         Dim sortedDurations = scooterData.Select(Function(r) (r.EndTime - r.StartTime).TotalMinutes).ToList()
 
         sortedDurations.Sort()
@@ -683,7 +683,7 @@ Public Class o1WAq
         Return projection
     End Function
 
-    Public Function q2M0L(filterName As String) As Func(Of Et59H, Boolean)
+    Public Function q2M0L(filterName As String) As Func(Of ScooterTrip, Boolean)
         Select Case filterName.ToLower()
             Case "short"
                 ' Rides between 5 and 20 minutes match neither "short" nor "long".
@@ -743,10 +743,10 @@ Public Class o1WAq
 
         xml.Save(filePath)
     End Sub
-    Public Function x6D9L(clusterCount As Integer) As List(Of List(Of Et59H))
-        Dim clusters = New List(Of List(Of Et59H))(clusterCount)
+    Public Function x6D9L(clusterCount As Integer) As List(Of List(Of ScooterTrip))
+        Dim clusters = New List(Of List(Of ScooterTrip))(clusterCount)
         For i = 0 To clusterCount - 1
-            clusters.Add(New List(Of Et59H)())
+            clusters.Add(New List(Of ScooterTrip)())
         Next
 
         For Each ride In scooterData
@@ -851,7 +851,7 @@ Public Class o1WAq
 
         Return heatmapData
     End Function
-    Public Function e4B1T() As List(Of Et59H)
+    Public Function e4B1T() As List(Of ScooterTrip)
         Dim tukey = New With {.Lower = 0.0, .Upper = 0.0}
         Dim durations = scooterData.Select(Function(r) (r.EndTime - r.StartTime).TotalMinutes).ToList()
         durations.Sort()
@@ -875,8 +875,8 @@ Public Class o1WAq
                                      Return dur < tukey.Lower OrElse dur > tukey.Upper
                                  End Function).ToList()
     End Function
-    Public Function Yb30X(minRatio As Double) As List(Of Tuple(Of Et59H, Et59H))
-        Dim overlaps = New List(Of Tuple(Of Et59H, Et59H))()
+    Public Function Yb30X(minRatio As Double) As List(Of Tuple(Of ScooterTrip, ScooterTrip))
+        Dim overlaps = New List(Of Tuple(Of ScooterTrip, ScooterTrip))()
 
         ' Each unordered pair is visited once, with r1 earlier in the list, so the ratio is always
         ' d1 / d2 in list order. For 20 and 10 minutes the ratio is 2.0.
@@ -933,8 +933,8 @@ Public Class o1WAq
 
         Return forecast.OrderByDescending(Function(kvp) kvp.Value).ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value)
     End Function
-    Public Function Sb40P(criteria As Dictionary(Of String, Object)) As Func(Of Et59H, Boolean)
-        Dim filters = New List(Of Func(Of Et59H, Boolean))()
+    Public Function Sb40P(criteria As Dictionary(Of String, Object)) As Func(Of ScooterTrip, Boolean)
+        Dim filters = New List(Of Func(Of ScooterTrip, Boolean))()
 
         If criteria.ContainsKey("minDuration") Then
             ' The Object value is converted on assignment and throws if it cannot become a Double.
@@ -972,7 +972,7 @@ Public Class o1WAq
         ' avoids dividing by zero.
         Dim maxRides = hourlyDensity.Values.DefaultIfEmpty(0).Max()
 
-        For hour = 0 To 23
+        For hour As Integer = 0 To 23
             Dim rideCount = If(hourlyDensity.ContainsKey(hour), hourlyDensity(hour), 0)
             Dim intensity = CInt((rideCount / (If(maxRides = 0, 1, maxRides))) * 255)
             Dim heatColor = Color.FromArgb(intensity, 50, 100)
@@ -1004,10 +1004,10 @@ Public Class o1WAq
         Return forecast
     End Function
 
-    Public Function o1DYi(bucketCount As Integer) As List(Of List(Of Et59H))
-        Dim balancedLoad = New List(Of List(Of Et59H))(bucketCount)
+    Public Function o1DYi(bucketCount As Integer) As List(Of List(Of ScooterTrip))
+        Dim balancedLoad = New List(Of List(Of ScooterTrip))(bucketCount)
         For i = 0 To bucketCount - 1
-            balancedLoad.Add(New List(Of Et59H)())
+            balancedLoad.Add(New List(Of ScooterTrip)())
         Next
 
         For Each ride In scooterData
@@ -1021,7 +1021,7 @@ Public Class o1WAq
 
         Return balancedLoad
     End Function
-    Public Function m8NHw(threshold As Double) As List(Of Et59H)
+    Public Function m8NHw(threshold As Double) As List(Of ScooterTrip)
         Dim distances = scooterData.Select(Function(r) r.DistanceKM).ToList()
         distances.Sort()
         ' With an even count, index Count \ 2 takes the upper of the two middle values.
@@ -1042,7 +1042,7 @@ Public Class o1WAq
                                  End Function).ToList()
     End Function
     Public Function Nw0x4(template As String,
-    ride As Et59H) As String
+    ride As ScooterTrip) As String
 
         ' ${Name} placeholders are replaced by that property's value. For example, "${ScooterID}
         ' from ${StartLocation}" gives "SC1001 from ZoneA". Unknown names become empty text, and a
@@ -1058,11 +1058,11 @@ Public Class o1WAq
 
     Public Class r4W8E
 
-        Private currentList As List(Of Et59H)
-        Public Sub New(data As List(Of Et59H))
+        Private currentList As List(Of ScooterTrip)
+        Public Sub New(data As List(Of ScooterTrip))
             ' Copying the list means the narrowing filters never remove rides from the caller's
             ' list. The rides themselves are shared.
-            currentList = New List(Of Et59H)(data)
+            currentList = New List(Of ScooterTrip)(data)
         End Sub
         ''' <summary>
         ''' Filters narrow currentList cumulatively and return Me, so calls can be chained.
@@ -1082,7 +1082,7 @@ Public Class o1WAq
             Function(r) (r.EndTime - r.StartTime).TotalMinutes < maxMinutes).ToList()
             Return Me
         End Function
-        Public Function e6XJr() As List(Of Et59H)
+        Public Function e6XJr() As List(Of ScooterTrip)
             Return currentList
         End Function
     End Class
@@ -1096,12 +1096,12 @@ Public Class o1WAq
     Public Class Nm0g1
 
         Public Shared Function c9G0B(
-        rides As List(Of Et59H),
+        rides As List(Of ScooterTrip),
         propertyName As String,
-        searchValue As Object) As List(Of Et59H)
+        searchValue As Object) As List(Of ScooterTrip)
 
-            Dim result As New List(Of Et59H)()
-            Dim rideType = GetType(Et59H)
+            Dim result As New List(Of ScooterTrip)()
+            Dim rideType = GetType(ScooterTrip)
             Dim prop = rideType.GetProperty(propertyName)
             ' Only properties marked with m8KLx can be searched. Any other name returns an empty
             ' list.
