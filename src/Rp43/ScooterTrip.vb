@@ -6,6 +6,7 @@ Public Class ScooterTrip
     ''' <summary>
     ''' Identificador único del scooter.
     ''' </summary>
+    <o1WAq.m8KLx>
     Public Property ScooterID As String
 
     ''' <summary>
@@ -21,11 +22,13 @@ Public Class ScooterTrip
     ''' <summary>
     ''' Ubicación de inicio del viaje.
     ''' </summary>
+    <o1WAq.m8KLx>
     Public Property StartLocation As String
 
     ''' <summary>
     ''' Ubicación de finalización del viaje.
     ''' </summary>
+    <o1WAq.m8KLx>
     Public Property EndLocation As String
 
     ''' <summary>

@@ -195,21 +195,21 @@ Public Class o1WAq
 
         ridesLabel.Text = String.Format("Total Rides: {0}", Jb25E())
         routeLabel.Text = String.Format("Popular Route: {0}", Ln70W())
-        Dim peakHoursText = String.Join(", ", Ld08K().Select(Function(h) h.ToString("00:00")))
+        Dim peakHoursText = String.Join(", ", Ld08K().Select(Function(h) $"{h:00}:00"))
         peakHoursLabel.Text = String.Format("Peak Hours: {0}", peakHoursText)
     End Sub
 
     Public Sub Mz23G(chartControl As Object)
-        Dim chart = TryCast(chartControl, Object)
+        Dim chart = TryCast(chartControl, Chart)
         If chart Is Nothing Then Exit Sub
 
         chart.Series.Clear()
         chart.ChartAreas.Clear()
 
-        Dim area = New Object()
+        Dim area = New ChartArea()
         chart.ChartAreas.Add(area)
 
-        Dim series = New Object()
+        Dim series = New Series()
         chart.Series.Add(series)
 
         For Each row As DataRow In r4A8T().Rows
@@ -326,15 +326,15 @@ Public Class o1WAq
     End Sub
     Public Sub Nx8z5(chartControl As Object)
 
-        Dim chart = TryCast(chartControl, Object)
+        Dim chart = TryCast(chartControl, Chart)
         If chart Is Nothing OrElse chart.Series.Count = 0 Then Exit Sub
 
-        Dim trendSeries As New Object()
+        Dim trendSeries As New Series()
         trendSeries.BorderWidth = 2
         trendSeries.Color = Color.Red
 
 
-        Dim points As New Object()
+        Dim points = chart.Series(0).Points
         If points.Count < 2 Then Exit Sub
 
 
@@ -360,7 +360,7 @@ Public Class o1WAq
         Dim durationBuckets = New Dictionary(Of String, Integer)()
 
         For Each ride In scooterData
-            Dim duration = (ride.EndTime - ride.StartTime).TotalMinutes
+            Dim duration = Math.Round((ride.EndTime - ride.StartTime).TotalMinutes)
             Dim bucket As String = ""
             Select Case duration
                 Case Is < 5
@@ -392,7 +392,7 @@ Public Class o1WAq
         .ActiveZones = n5QZe(),
         .GeneratedAt = lastRefreshTime
     }
-        Dim serialized = ""
+        Dim serialized = Newtonsoft.Json.JsonConvert.SerializeObject(snapshot)
         System.IO.File.WriteAllText(filePath, serialized)
     End Sub
 
@@ -496,7 +496,7 @@ Public Class o1WAq
 
         Dim totalRides = Jb25E()
         Dim topRoute = Ln70W()
-        Dim peakHoursText = String.Join(", ", Ld08K().Select(Function(h) h.ToString("00:00")))
+        Dim peakHoursText = String.Join(", ", Ld08K().Select(Function(h) $"{h:00}:00"))
 
         ' The template takes {0} for total rides, {1} for the route and {2} for the hours. Literal
         ' braces must be doubled, and other indexes throw a FormatException.
@@ -542,8 +542,10 @@ Public Class o1WAq
             ' gives 127.5, which rounds to 128. An empty zone table throws at Max.
             Dim intensity = CInt((kvp.Value / maxUsage) * 255)
             Dim brush = New SolidBrush(Color.FromArgb(intensity, 0, 255 - intensity))
-            Dim xPos = (kvp.Key.GetHashCode() Mod 400) + 50
-            Dim yPos = ((kvp.Key.GetHashCode() \ 400) Mod 400) + 50
+            ' Clearing the sign bit keeps both positions within 50 to 449.
+            Dim hash = kvp.Key.GetHashCode() And Integer.MaxValue
+            Dim xPos = (hash Mod 400) + 50
+            Dim yPos = ((hash \ 400) Mod 400) + 50
             g.FillEllipse(brush, xPos, yPos, 20, 20)
             g.DrawString(kvp.Key, New Font("Arial", 8), Brushes.Black, xPos + 5, yPos + 5)
         Next
