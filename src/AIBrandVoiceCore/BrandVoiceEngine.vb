@@ -84,6 +84,12 @@ Public Class BrandVoiceEngine
     Public Event ErrorOccurred As EventHandler(Of ErrorEventArgs)
 
     ' Methods
+    ' Keeps the path that SaveConfiguration and LoadConfiguration use, then loads the defaults
+    Public Sub New(configPath As String)
+        _configPath = configPath
+        InitializeEngine()
+    End Sub
+
     ' Worker method to initialize engine, load profiles, and apply defaults
     Private Sub InitializeEngine()
         Try
@@ -211,7 +217,7 @@ Public Class BrandVoiceEngine
         End Try
     End Sub
 
-    Private Sub SaveConfiguration()
+    Public Sub SaveConfiguration()
         Try
             ' Initialize a list to hold configuration lines
             Dim configLines As New List(Of String)()
@@ -254,7 +260,7 @@ Public Class BrandVoiceEngine
     End Sub
 
     ' Worker method to handle deserialization of profiles
-    Private Sub LoadConfiguration()
+    Public Sub LoadConfiguration()
         ' A missing file loads the defaults, replacing any profiles already present. A parse
         ' failure leaves the current profiles in place.
         Try
@@ -324,9 +330,10 @@ Public Class BrandVoiceEngine
     End Sub
 
     ' Worker method to process text tone asynchronously
-    Private Async Sub ProcessTextAsync(text As String, platform As String)
+    Public Async Sub ProcessTextAsync(text As String, platform As String)
         ' An Async Sub cannot be awaited and returns to its caller at the first Await, so failures
-        ' reach callers only through ErrorOccurred.
+        ' reach callers only through ErrorOccurred. Text that fails validation is only logged.
+        If Not ValidateInputText(text) Then Return
         Try
             ' Notify subscribers of the start of the text processing operation
             RaiseEvent ToneAdjustmentStarted(Me, New ToneAdjustmentEventArgs(platform, text))
@@ -516,7 +523,7 @@ Public Class BrandVoiceEngine
     End Function
 
     ' Worker method to retrieve usage data
-    Private Function GenerateAnalyticsSummary() As String
+    Public Function GenerateAnalyticsSummary() As String
         ' Generate a summary of analytics data
 
         Dim summary As New List(Of String)
