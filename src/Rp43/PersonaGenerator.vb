@@ -64,7 +64,8 @@ Public Class PersonaGenerator
     ''' </summary>
     Private Shared Function DrawVisualIdentity(persona As Persona) As Image
         Dim bmp As New Bitmap(350, 350)
-        Using g = Graphics.FromImage(bmp), brush As New SolidBrush(persona.BrandColor), font As New Font("Arial", 12)
+        Using g = Graphics.FromImage(bmp), brush As New SolidBrush(persona.BrandColor), font As New Font("Arial", 12),
+              format As New StringFormat With {.Alignment = StringAlignment.Center}
             g.Clear(Color.White)
             Dim bounds As New Rectangle(75, 40, 200, 200)
             Select Case persona.Shape
@@ -76,7 +77,6 @@ Public Class PersonaGenerator
                     g.FillPolygon(brush, {New Point(175, 40), New Point(275, 110), New Point(235, 240),
                         New Point(115, 240), New Point(75, 110)})
             End Select
-            Dim format As New StringFormat With {.Alignment = StringAlignment.Center}
             g.DrawString(persona.Name, font, Brushes.Black, New RectangleF(0, 270, 350, 40), format)
         End Using
         Return bmp
