@@ -53,6 +53,7 @@ Public Class BrandVoiceEngineTests
     Public Sub SavedProfilesLoadBackIntoAnotherEngine()
         engine.VoiceProfiles("TikTok").ToneIntensity = 0.4
         engine.VoiceProfiles("Twitter").Keywords.Add("sharp")
+        engine.VoiceProfiles("LinkedIn").Keywords.Clear()
         engine.SaveConfiguration()
         Assert.StartsWith("<?xml", File.ReadAllText(configPath))
 
@@ -62,6 +63,9 @@ Public Class BrandVoiceEngineTests
         Assert.Equal(0.4, other.VoiceProfiles("TikTok").ToneIntensity)
         Assert.Equal(ToneType.Playful, other.VoiceProfiles("TikTok").Tone)
         Assert.Equal({"witty", "brief", "sharp"}, other.VoiceProfiles("Twitter").Keywords)
+        Assert.Empty(other.VoiceProfiles("LinkedIn").Keywords)
+        engine.LoadConfiguration()
+        Assert.Equal("Greetings.", Rewrite("hi", "LinkedIn"))
     End Sub
 
     <Fact>

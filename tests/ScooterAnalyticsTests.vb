@@ -224,7 +224,7 @@ Public Class ScooterAnalyticsTests
         Assert.Equal(New Size(600, 200), strip.Size)
         Dim busiest = analytics.Ld08K()(0)
         Assert.Equal(Color.FromArgb(255, 50, 100), strip.GetPixel(busiest * 25 + 12, 150))
-        Assert.Equal(Color.FromArgb(0, 50, 100), strip.GetPixel((busiest + 12) Mod 24 * 25 + 12, 150))
+        Assert.Equal(Color.FromArgb(0, 50, 100), strip.GetPixel(((busiest + 12) Mod 24) * 25 + 12, 150))
 
         Dim box As New PictureBox With {.Size = New Size(300, 300)}
         analytics.c4SPx(box)
@@ -249,6 +249,7 @@ Public Class ScooterAnalyticsTests
         Assert.False(analytics.Se2c3("31st of never"))
         analytics.Fj6w4("ana", "export")
         Assert.Equal("User u7 shows frequent usage between 17:00 - 19:00.", analytics.j4J2W("u7"))
-        Assert.Matches("^User likely belongs to Cluster -?[0-4]$", analytics.a5GSc("u7"))
+        ' Several of these names hash to a negative number.
+        Assert.All(Enumerable.Range(0, 20), Sub(i) Assert.Matches("^User likely belongs to Cluster [0-4]$", analytics.a5GSc("u" & i)))
     End Sub
 End Class

@@ -231,17 +231,15 @@ Public Class BrandVoiceEngine
                 Dim profile = kvp.Value
 
                 configLines.Add("  <Profile>")
-                ' The dictionary key is written, not profile.Name; loading fills only the key and
-                ' leaves each profile's Name empty.
+                ' The dictionary key is written, not profile.Name; loading sets it as both the key
+                ' and the profile's Name.
                 configLines.Add($"    <Name>{kvp.Key}</Name>")
                 configLines.Add($"    <Tone>{profile.Tone}</Tone>")
-                ' Intensity is written and later parsed with the current culture, so save and load
-                ' must run under the same culture; 0.85 may be written as "0,85" under another
-                ' one.
-                configLines.Add($"    <Intensity>{profile.ToneIntensity}</Intensity>")
+                ' Intensity is written and parsed with the invariant culture, so a file saved
+                ' under one culture loads under another.
+                configLines.Add($"    <Intensity>{profile.ToneIntensity.ToString(Globalization.CultureInfo.InvariantCulture)}</Intensity>")
                 ' Keywords are joined and split on commas, so a keyword containing a comma loads
-                ' back as two. An empty list saves as an empty element and loads as a list holding
-                ' one empty string.
+                ' back as two. An empty list saves as an empty element and loads as an empty list.
                 configLines.Add($"    <Keywords>{String.Join(",", profile.Keywords)}</Keywords>")
                 configLines.Add("  </Profile>")
             Next
@@ -299,14 +297,15 @@ Public Class BrandVoiceEngine
 
                     ElseIf line.Contains("<Intensity>") Then
                         ' Extract the intensity and parse it as a double
-                        currentProfile.ToneIntensity = Double.Parse(line.Split(">"c)(1).Split("<"c)(0))
+                        currentProfile.ToneIntensity = Double.Parse(line.Split(">"c)(1).Split("<"c)(0), Globalization.CultureInfo.InvariantCulture)
 
                     ElseIf line.Contains("<Keywords>") Then
                         ' Extract the keywords and split into a list
-                        currentProfile.Keywords = line.Split(">"c)(1).Split("<"c)(0).Split(","c).ToList()
+                        currentProfile.Keywords = line.Split(">"c)(1).Split("<"c)(0).Split({","c}, StringSplitOptions.RemoveEmptyEntries).ToList()
 
                     ElseIf line.Contains("</Profile>") Then
-                        ' End of profile; add it to the dictionary
+                        ' End of profile; name it and add it to the dictionary
+                        currentProfile.Name = currentPlatform
                         profiles.Add(currentPlatform, currentProfile)
                     End If
                 Next

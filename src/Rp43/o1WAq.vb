@@ -535,6 +535,7 @@ Public Class o1WAq
 
         Dim bmp = New Bitmap(500, 500)
         Dim g = Graphics.FromImage(bmp)
+        Dim labelFont = New Font("Arial", 8)
         Dim zoneData = n5QZe()
         Dim maxUsage = zoneData.Values.Max()
         For Each kvp In zoneData
@@ -547,8 +548,10 @@ Public Class o1WAq
             Dim xPos = (hash Mod 400) + 50
             Dim yPos = ((hash \ 400) Mod 400) + 50
             g.FillEllipse(brush, xPos, yPos, 20, 20)
-            g.DrawString(kvp.Key, New Font("Arial", 8), Brushes.Black, xPos + 5, yPos + 5)
+            brush.Dispose()
+            g.DrawString(kvp.Key, labelFont, Brushes.Black, xPos + 5, yPos + 5)
         Next
+        labelFont.Dispose()
         g.Dispose()
         Return bmp
     End Function
@@ -575,7 +578,7 @@ Public Class o1WAq
     End Sub
     Public Function a5GSc(userId As String) As String
         Dim clusters = 5
-        Dim hash = userId.GetHashCode() Mod clusters
+        Dim hash = (userId.GetHashCode() And Integer.MaxValue) Mod clusters
         Return $"User likely belongs to Cluster {hash}"
     End Function
 
@@ -724,6 +727,7 @@ Public Class o1WAq
             End Using
         Next
 
+        g.Dispose()
         pic.Image = image
     End Sub
 
@@ -979,27 +983,29 @@ Public Class o1WAq
             Dim intensity = CInt((rideCount / (If(maxRides = 0, 1, maxRides))) * 255)
             Dim heatColor = Color.FromArgb(intensity, 50, 100)
 
-            Using brush As New SolidBrush(heatColor)
+            Using brush As New SolidBrush(heatColor), labelFont As New Font("Arial", 8)
                 ' 600 \ 24 = 25 px per hour, so the 24 columns fill the width exactly.
                 Dim xWidth = width \ 24
                 Dim xStart = hour * xWidth
                 g.FillRectangle(brush, xStart, 0, xWidth, height)
-                g.DrawString(hour.ToString(), New Font("Arial", 8), Brushes.Black, xStart + 2, 2)
+                g.DrawString(hour.ToString(), labelFont, Brushes.Black, xStart + 2, 2)
             End Using
         Next
 
+        g.Dispose()
         Return bmp
     End Function
 
     Public Function f9B3C(steps As Integer) As List(Of Double)
         Dim rides = scooterData.Select(Function(r) (r.EndTime - r.StartTime).TotalMinutes).ToList()
         Dim forecast = New List(Of Double)()
+        Dim rnd = New Random()
 
         For i = 1 To steps
             ' The average is over the last seven durations in list order, not time order. An empty
             ' ride list throws at Average.
             Dim nextAvg = rides.Skip(Math.Max(0, rides.Count - 7)).Take(7).Average()
-            Dim trend = (New Random()).NextDouble() * 10 - 5
+            Dim trend = rnd.NextDouble() * 10 - 5
             forecast.Add(nextAvg + trend)
         Next
 
