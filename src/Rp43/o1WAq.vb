@@ -419,16 +419,16 @@ Public Class o1WAq
     propertyValue As Object) As List(Of ScooterTrip)
 
         Dim param = Expression.Parameter(GetType(ScooterTrip), "r")
-        Dim property_ = Expression.Property(param, propertyName)
+        Dim propertyExpression = Expression.Property(param, propertyName)
         ' propertyName must name a public property of ScooterTrip, or Expression.Property throws.
         ' ChangeType turns the value into that property's type using the current culture, for
         ' example the string "2.3" into Double.
-        Dim value = Convert.ChangeType(propertyValue, property_.Type)
-        Dim constant = Expression.Constant(value, property_.Type)
+        Dim value = Convert.ChangeType(propertyValue, propertyExpression.Type)
+        Dim constant = Expression.Constant(value, propertyExpression.Type)
 
         ' For strings, Expression.Equal compares with =, which is case-sensitive here, unlike the
         ' OrdinalIgnoreCase filters elsewhere.
-        Dim comparison = Expression.Equal(property_, constant)
+        Dim comparison = Expression.Equal(propertyExpression, constant)
         Dim lambda = Expression.Lambda(Of Func(Of ScooterTrip, Boolean))(comparison, param).Compile()
 
         Return scooterData.Where(lambda).ToList()
@@ -578,8 +578,8 @@ Public Class o1WAq
     End Sub
     Public Function a5GSc(userId As String) As String
         Dim clusters = 5
-        Dim hash = (userId.GetHashCode() And Integer.MaxValue) Mod clusters
-        Return $"User likely belongs to Cluster {hash}"
+        Dim cluster = (userId.GetHashCode() And Integer.MaxValue) Mod clusters
+        Return $"User likely belongs to Cluster {cluster}"
     End Function
 
     Public Function Wb51A(percentile As Double) As List(Of ScooterTrip)
@@ -816,10 +816,10 @@ Public Class o1WAq
     End Function
     Public Function Wq69Z(maxIdleHours As Double) As List(Of String)
         Dim warnings = New List(Of String)()
-        Dim idleMap = scooterData.GroupBy(Function(r) r.ScooterID).ToDictionary(Function(g) g.Key, Function(g) g.OrderBy(Function(r) r.StartTime).ToList())
+        Dim ridesByScooter = scooterData.GroupBy(Function(r) r.ScooterID).ToDictionary(Function(g) g.Key, Function(g) g.OrderBy(Function(r) r.StartTime).ToList())
 
-        For Each vehicle In idleMap.Keys
-            Dim rides = idleMap(vehicle)
+        For Each vehicle In ridesByScooter.Keys
+            Dim rides = ridesByScooter(vehicle)
             For i = 1 To rides.Count - 1
                 Dim prev = rides(i - 1)
                 Dim curr = rides(i)
@@ -882,7 +882,7 @@ Public Class o1WAq
                                  End Function).ToList()
     End Function
     Public Function Yb30X(minRatio As Double) As List(Of Tuple(Of ScooterTrip, ScooterTrip))
-        Dim overlaps = New List(Of Tuple(Of ScooterTrip, ScooterTrip))()
+        Dim pairs = New List(Of Tuple(Of ScooterTrip, ScooterTrip))()
 
         ' Each unordered pair is visited once, with r1 earlier in the list, so the ratio is always
         ' d1 / d2 in list order. For 20 and 10 minutes the ratio is 2.0.
@@ -899,14 +899,14 @@ Public Class o1WAq
                     If d2.TotalMinutes > 0 Then
                         Dim ratio = d1.TotalMinutes / d2.TotalMinutes
                         If ratio >= minRatio Then
-                            overlaps.Add(Tuple.Create(r1, r2))
+                            pairs.Add(Tuple.Create(r1, r2))
                         End If
                     End If
                 End If
             Next
         Next
 
-        Return overlaps
+        Return pairs
     End Function
     Public Function Cx98R() As Dictionary(Of String, Dictionary(Of String, Integer))
         Dim hub = New Dictionary(Of String, Dictionary(Of String, Integer))()
@@ -972,7 +972,7 @@ Public Class o1WAq
 
         Dim hourlyDensity = scooterData.
         GroupBy(Function(r) r.StartTime.Hour).
-        ToDictionary(Function(k) k.Key, Function(v) v.Count())
+        ToDictionary(Function(hourRides) hourRides.Key, Function(hourRides) hourRides.Count())
 
         ' DefaultIfEmpty keeps Max from throwing when there are no rides. The check below then
         ' avoids dividing by zero.
@@ -997,14 +997,14 @@ Public Class o1WAq
     End Function
 
     Public Function f9B3C(steps As Integer) As List(Of Double)
-        Dim rides = scooterData.Select(Function(r) (r.EndTime - r.StartTime).TotalMinutes).ToList()
+        Dim durations = scooterData.Select(Function(r) (r.EndTime - r.StartTime).TotalMinutes).ToList()
         Dim forecast = New List(Of Double)()
         Dim rnd = New Random()
 
         For i = 1 To steps
             ' The average is over the last seven durations in list order, not time order. An empty
             ' ride list throws at Average.
-            Dim nextAvg = rides.Skip(Math.Max(0, rides.Count - 7)).Take(7).Average()
+            Dim nextAvg = durations.Skip(Math.Max(0, durations.Count - 7)).Take(7).Average()
             Dim trend = rnd.NextDouble() * 10 - 5
             forecast.Add(nextAvg + trend)
         Next
@@ -1013,9 +1013,9 @@ Public Class o1WAq
     End Function
 
     Public Function o1DYi(bucketCount As Integer) As List(Of List(Of ScooterTrip))
-        Dim balancedLoad = New List(Of List(Of ScooterTrip))(bucketCount)
+        Dim buckets = New List(Of List(Of ScooterTrip))(bucketCount)
         For i = 0 To bucketCount - 1
-            balancedLoad.Add(New List(Of ScooterTrip)())
+            buckets.Add(New List(Of ScooterTrip)())
         Next
 
         For Each ride In scooterData
@@ -1024,10 +1024,10 @@ Public Class o1WAq
             ' 3 Mod 2 = 1. bucketCount must be at least 1, because Mod 0 throws.
             Dim index = CInt(ride.DistanceKM \ 2) Mod bucketCount
             If index >= bucketCount Then index = bucketCount - 1
-            balancedLoad(index).Add(ride)
+            buckets(index).Add(ride)
         Next
 
-        Return balancedLoad
+        Return buckets
     End Function
     Public Function m8NHw(threshold As Double) As List(Of ScooterTrip)
         Dim distances = scooterData.Select(Function(r) r.DistanceKM).ToList()
