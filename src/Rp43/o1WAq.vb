@@ -189,9 +189,9 @@ Public Class o1WAq
     End Sub
 
     Public Sub f1WQt(
-    ridesLabel As Windows.Forms.Label,
-    peakHoursLabel As Windows.Forms.Label,
-    routeLabel As Windows.Forms.Label)
+    ridesLabel As Label,
+    peakHoursLabel As Label,
+    routeLabel As Label)
 
         ridesLabel.Text = String.Format("Total Rides: {0}", Jb25E())
         routeLabel.Text = String.Format("Popular Route: {0}", Ln70W())
@@ -454,17 +454,6 @@ Public Class o1WAq
 
     Public Function Ds6q7() As List(Of String)
         Dim hour As Integer = DateTime.Now.Hour
-        Dim period As String
-
-        If hour >= 5 AndAlso hour <= 9 Then
-            period = "Morning"
-        ElseIf hour >= 10 AndAlso hour <= 14 Then
-            period = "Midday"
-        ElseIf hour >= 15 AndAlso hour <= 18 Then
-            period = "Afternoon"
-        Else
-            period = "Evening"
-        End If
 
         Dim zoneScores As New Dictionary(Of String, Integer)
 
@@ -783,8 +772,7 @@ Public Class o1WAq
         End Select
     End Function
     Public Function g7PSj() As List(Of Tuple(Of String, String, Integer))
-        Dim flows = scooterData.GroupBy(Function(r) Tuple.Create(r.StartLocation, r.EndLocation)).Select(Function(g) Tuple.Create(g.Key.Item1, g.Key.Item2, g.Count())).OrderByDescending(Function(t) t.Item3).ToList()
-        Return flows
+        Return scooterData.GroupBy(Function(r) Tuple.Create(r.StartLocation, r.EndLocation)).Select(Function(g) Tuple.Create(g.Key.Item1, g.Key.Item2, g.Count())).OrderByDescending(Function(t) t.Item3).ToList()
     End Function
     Public Function Gn8x9(binCount As Integer) As Dictionary(Of String, Integer)
         Dim minMinutes = 0
