@@ -35,20 +35,5 @@ Public Class ScooterTrip
     ''' Distancia recorrida en este viaje (en kilómetros).
     ''' </summary>
     Public Property DistanceKM As Single
-
-    Friend Shared Function IsObjectAssigned() As Boolean
-        Dim value As Object = Nothing
-        Return value IsNot Nothing
-    End Function
-
-    Friend Shared Sub FillSquares()
-        ' The upper bound 999 gives 1000 elements, indices 0 through 999, matching the loop range.
-        Dim squares As Integer() = New Integer(999) {}
-        For index As Integer = 0 To 999
-            ' The largest entry is 999 * 999 = 998001, far below Integer.MaxValue, so this
-            ' multiplication cannot overflow.
-            squares(index) = index * index
-        Next
-    End Sub
 End Class
 End Namespace
