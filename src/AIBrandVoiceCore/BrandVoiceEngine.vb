@@ -8,11 +8,6 @@ Namespace AIBrandVoiceCore
 ''' exceptions.
 ''' </summary>
 Public Class BrandVoiceEngine
-    ' Project: BrandVoiceEngine.vb
-    ' Purpose: Generates brand-consistent text across multiple social media platforms.
-    ' Integration/Dependency: Logs to a local file, runs on .NET Framework 4.6.
-    ' Modifiable: VoiceProfiles dictionary, tone adjustment logic, new platform settings.
-
     ' Properties
     ' Public, accessible to event subscribers
     Public Property VoiceProfiles As Dictionary(Of String, VoiceProfile) ' Platform-specific voice settings
